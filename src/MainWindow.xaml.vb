@@ -36,10 +36,12 @@ Public Class MainWindow
   Private Sub CommandType_SelectionChanged(sender As Object, e As SelectionChangedEventArgs)
     Try
       Dim cb As ComboBox = CType(sender, ComboBox)
-      If grdEvents.SelectedIndex >= 0 Then
-        ' The ComboBox binding is OneWay, so this handler is what stores the chosen type in the
-        ' table. SelectedIndex is -1 while no row is selected, and then nothing is written.
-        m_DataTable.Rows(grdEvents.SelectedIndex).Item("ComType") = cb.SelectedValue
+      Dim drv As DataRowView = TryCast(cb.DataContext, DataRowView)
+      ' The ComboBox binding is OneWay, so this handler is what stores the chosen type, in the row
+      ' in which the ComboBox stands. A selection made by the binding itself equals the row's
+      ' value, and then nothing is written.
+      If drv IsNot Nothing AndAlso cb.SelectedValue IsNot Nothing AndAlso Not cb.SelectedValue.Equals(drv.Item("ComType")) Then
+        drv.Item("ComType") = cb.SelectedValue
       End If
     Catch ex As Exception
       clsError.ShowError(ex)
@@ -130,10 +132,11 @@ Public Class MainWindow
       grdEvents.CommitEdit(DataGridEditingUnit.Row, True)
       ' Shows the unfiltered view; the checked filter radio button is left as it was.
       grdEvents.ItemsSource = m_DataTable.DefaultView
-      ' m_IsDirty stays set when SaveDocument returns False; only a caught exception makes this
-      ' function return False.
+      ' Returns False, and m_IsDirty stays set, when SaveDocument returns False or this throws.
       If clsXmlFile.SaveDocument(m_DataTable, clsSettings.XmlFilePath, m_Datapath) Then
         m_IsDirty = False
+      Else
+        IsError = True
       End If
     Catch ex As Exception
       clsError.ShowError(ex)
@@ -270,8 +273,8 @@ Public Class MainWindow
 
   ''' <summary>
   ''' Skipped entirely when startup failed. Yes exports the XML file and keeps the window open if
-  ''' that throws. No, or an unchanged table, saves the settings and writes the table to
-  ''' LastUsedConfig.json for the next start. Cancel keeps the window open.
+  ''' that fails. A successful export, No, or an unchanged table saves the settings and writes the
+  ''' table to LastUsedConfig.json for the next start. Cancel keeps the window open.
   ''' </summary>
   Private Sub MainWindow_Closing(sender As Object, e As CancelEventArgs) Handles Me.Closing
     Try
@@ -286,10 +289,8 @@ Public Class MainWindow
                                     "Do you want to save them to the EventCommands file before exiting?",
                                     My.Application.Info.ProductName, MessageBoxButton.YesNoCancel, MessageBoxImage.Question)
         End If
-        If MsgAnswer = MessageBoxResult.Yes Then
-          If Not SaveXmlFile() Then
-            e.Cancel = True
-          End If
+        If MsgAnswer = MessageBoxResult.Yes AndAlso Not SaveXmlFile() Then
+          e.Cancel = True
         Else
           If MsgAnswer <> MessageBoxResult.Cancel Then
             clsSettings.Save()

@@ -1,0 +1,50 @@
+Imports System.IO
+Imports Microsoft.Win32
+Imports Xunit
+
+Public Class clsSettingsTests
+    Private Const cInvelosPath As String = "Software\Invelos Software"
+    Private Const cProfilerPath As String = "Software\Invelos Software\DVD Profiler"
+    Private Const cProfilerKey As String = "Software\CommandOnEventGUI"
+
+    ''' <summary>
+    ''' Load as MainWindow_Loaded calls it, then Save as MainWindow_Closing does, then Load again
+    ''' as the next start does.
+    ''' </summary>
+    <Fact>
+    Public Sub LoadGivesDefaultsAndReadsBackWhatSaveStored()
+        Dim MadeHostKey As Boolean = Registry.CurrentUser.OpenSubKey(cInvelosPath) Is Nothing
+        Dim AppPath As String = Path.Combine(Path.GetTempPath(), "DVD Profiler")
+        Registry.CurrentUser.CreateSubKey(cProfilerPath).SetValue("AppPath", AppPath)
+        Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+        Try
+            clsSettings.Load()
+            Assert.Equal(AppPath, clsSettings.DefaultCommandPath)
+            Assert.Equal(12, clsSettings.FontSize)
+            Assert.False(clsSettings.UseBold)
+            Assert.Equal(Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.MyDocuments), "DVD Profiler"), clsSettings.XmlFilePath)
+
+            clsSettings.DefaultCommandPath = Path.GetTempPath()
+            clsSettings.FontSize = 20
+            clsSettings.UseBold = True
+            clsSettings.Save()
+            Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cProfilerKey)
+                Assert.IsType(Of Integer)(Key.GetValue("Fontsize"))
+                Assert.Equal("True", Key.GetValue("useBold"))
+            End Using
+
+            clsSettings.DefaultCommandPath = Nothing
+            clsSettings.FontSize = 0
+            clsSettings.UseBold = False
+            clsSettings.Load()
+            Assert.Equal(Path.GetTempPath(), clsSettings.DefaultCommandPath)
+            Assert.Equal(20, clsSettings.FontSize)
+            Assert.True(clsSettings.UseBold)
+        Finally
+            Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+            If MadeHostKey Then
+                Registry.CurrentUser.DeleteSubKeyTree(cInvelosPath, False)
+            End If
+        End Try
+    End Sub
+End Class

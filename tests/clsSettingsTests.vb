@@ -15,7 +15,13 @@ Public Class clsSettingsTests
     Public Sub LoadGivesDefaultsAndReadsBackWhatSaveStored()
         Dim MadeHostKey As Boolean = Registry.CurrentUser.OpenSubKey(cInvelosPath) Is Nothing
         Dim AppPath As String = Path.Combine(Path.GetTempPath(), "DVD Profiler")
-        Registry.CurrentUser.CreateSubKey(cProfilerPath).SetValue("AppPath", AppPath)
+        ' A host that is really installed keeps its own AppPath.
+        Using HostKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cProfilerPath)
+            If HostKey.GetValue("AppPath") Is Nothing Then
+                HostKey.SetValue("AppPath", AppPath)
+            End If
+            AppPath = HostKey.GetValue("AppPath")
+        End Using
         Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
         Try
             clsSettings.Load()

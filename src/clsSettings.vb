@@ -34,8 +34,8 @@ Public Class clsSettings
 
     Public Shared Sub Load()
         Try
-            'Load app path from Profiler
-            Dim AppPath As String = CType(Registry.CurrentUser.OpenSubKey(cProfilerPath).GetValue(cAppPath), String)
+            'Load app path from Profiler; empty when its key or value is absent
+            Dim AppPath As String = CType(If(Registry.CurrentUser.OpenSubKey(cProfilerPath)?.GetValue(cAppPath), String.Empty), String)
 
             ' CreateSubKey opens the key or creates it, writable. It is kept open for Save, so
             ' Load must run before Save.

@@ -15,15 +15,24 @@ Public Class clsSettingsTests
     Public Sub LoadGivesDefaultsAndReadsBackWhatSaveStored()
         Dim MadeHostKey As Boolean = Registry.CurrentUser.OpenSubKey(cInvelosPath) Is Nothing
         Dim AppPath As String = Path.Combine(Path.GetTempPath(), "DVD Profiler")
-        ' A host that is really installed keeps its own AppPath.
-        Using HostKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cProfilerPath)
-            If HostKey.GetValue("AppPath") Is Nothing Then
-                HostKey.SetValue("AppPath", AppPath)
-            End If
-            AppPath = HostKey.GetValue("AppPath")
-        End Using
         Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
         Try
+            If MadeHostKey Then
+                ' Without the host's key, Load still opens this tool's own key, so Save stores.
+                clsSettings.Load()
+                clsSettings.Save()
+                Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cProfilerKey)
+                    Assert.Equal(12, Key.GetValue("Fontsize"))
+                End Using
+                Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+            End If
+            ' A host that is really installed keeps its own AppPath.
+            Using HostKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cProfilerPath)
+                If HostKey.GetValue("AppPath") Is Nothing Then
+                    HostKey.SetValue("AppPath", AppPath)
+                End If
+                AppPath = HostKey.GetValue("AppPath")
+            End Using
             clsSettings.Load()
             Assert.Equal(AppPath, clsSettings.DefaultCommandPath)
             Assert.Equal(12, clsSettings.FontSize)

@@ -11,10 +11,10 @@ Public Class clsSettings
     Public Shared TestMode As Boolean = False
 
     ''' <summary>
-    ''' Read only for the host program's install path. cProfilerKey below is this tool's own key.
+    ''' Read only for the host program's install path.
     ''' </summary>
     Private Const cProfilerPath As String = "Software\Invelos Software\DVD Profiler"
-    Private Const cProfilerKey As String = "Software\CommandOnEventGUI"
+    Private Const cSettingsKey As String = "Software\CommandOnEventGUI"
     Private Const cAppPath As String = "AppPath"
     Private Const cCommandPath As String = "CommandPath"
     Private Const cFontSize As String = "Fontsize"
@@ -39,7 +39,7 @@ Public Class clsSettings
 
             ' CreateSubKey opens the key or creates it, writable. It is kept open for Save, so
             ' Load must run before Save.
-            MyRegKey = Registry.CurrentUser.CreateSubKey(cProfilerKey)
+            MyRegKey = Registry.CurrentUser.CreateSubKey(cSettingsKey)
 
             'Set default path for command files
             DefaultCommandPath = MyRegKey.GetValue(cCommandPath, AppPath)

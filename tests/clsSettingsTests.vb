@@ -5,7 +5,7 @@ Imports Xunit
 Public Class clsSettingsTests
     Private Const cInvelosPath As String = "Software\Invelos Software"
     Private Const cProfilerPath As String = "Software\Invelos Software\DVD Profiler"
-    Private Const cProfilerKey As String = "Software\CommandOnEventGUI"
+    Private Const cSettingsKey As String = "Software\CommandOnEventGUI"
 
     ''' <summary>
     ''' Load as MainWindow_Loaded calls it, then Save as MainWindow_Closing does, then Load again
@@ -15,16 +15,16 @@ Public Class clsSettingsTests
     Public Sub LoadGivesDefaultsAndReadsBackWhatSaveStored()
         Dim MadeHostKey As Boolean = Registry.CurrentUser.OpenSubKey(cInvelosPath) Is Nothing
         Dim AppPath As String = Path.Combine(Path.GetTempPath(), "DVD Profiler")
-        Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+        Registry.CurrentUser.DeleteSubKeyTree(cSettingsKey, False)
         Try
             If MadeHostKey Then
                 ' Without the host's key, Load still opens this tool's own key, so Save stores.
                 clsSettings.Load()
                 clsSettings.Save()
-                Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cProfilerKey)
+                Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cSettingsKey)
                     Assert.Equal(12, Key.GetValue("Fontsize"))
                 End Using
-                Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+                Registry.CurrentUser.DeleteSubKeyTree(cSettingsKey, False)
             End If
             ' A host that is really installed keeps its own AppPath.
             Using HostKey As RegistryKey = Registry.CurrentUser.CreateSubKey(cProfilerPath)
@@ -43,7 +43,7 @@ Public Class clsSettingsTests
             clsSettings.FontSize = 20
             clsSettings.UseBold = True
             clsSettings.Save()
-            Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cProfilerKey)
+            Using Key As RegistryKey = Registry.CurrentUser.OpenSubKey(cSettingsKey)
                 Assert.IsType(Of Integer)(Key.GetValue("Fontsize"))
                 Assert.Equal("True", Key.GetValue("useBold"))
             End Using
@@ -56,7 +56,7 @@ Public Class clsSettingsTests
             Assert.Equal(20, clsSettings.FontSize)
             Assert.True(clsSettings.UseBold)
         Finally
-            Registry.CurrentUser.DeleteSubKeyTree(cProfilerKey, False)
+            Registry.CurrentUser.DeleteSubKeyTree(cSettingsKey, False)
             If MadeHostKey Then
                 Registry.CurrentUser.DeleteSubKeyTree(cInvelosPath, False)
             End If

@@ -14,7 +14,7 @@ Public Class MainWindow
   ''' </summary>
   Private WithEvents m_DataTable As DataTable
   Private m_DataFile As String
-  Private m_Datapath As String
+  Private m_DataPath As String
   Dim m_ErrorExit As Boolean = False
   Dim m_IsDirty As Boolean = False
   Private m_LoadedFile As String
@@ -102,19 +102,18 @@ Public Class MainWindow
       m_DataTable = New DataTable("Commands")
 
       Dim dcEnabled = New DataColumn("Enabled", Type.GetType("System.Boolean"))
-      Dim dcCOmType = New DataColumn("ComType")
+      Dim dcComType = New DataColumn("ComType")
       Dim dcEvent = New DataColumn("Event")
       Dim dcCommandFile = New DataColumn("CommandFile")
       Dim dcArguments = New DataColumn("Arguments")
 
       m_DataTable.Columns.Add(dcEnabled)
-      m_DataTable.Columns.Add(dcCOmType)
+      m_DataTable.Columns.Add(dcComType)
       m_DataTable.Columns.Add(dcEvent)
       m_DataTable.Columns.Add(dcCommandFile)
       m_DataTable.Columns.Add(dcArguments)
 
-      ' Index 2 is the Event column only because of the add order above.
-      m_DataTable.Columns(2).ReadOnly = "True"
+      dcEvent.ReadOnly = True
 
       For Each evt As String In clsEvents.Events
         AddRow(False, evt, String.Empty)
@@ -133,7 +132,7 @@ Public Class MainWindow
       ' Shows the unfiltered view; the checked filter radio button is left as it was.
       grdEvents.ItemsSource = m_DataTable.DefaultView
       ' Returns False, and m_IsDirty stays set, when SaveDocument returns False or this throws.
-      If clsXmlFile.SaveDocument(m_DataTable, clsSettings.XmlFilePath, m_Datapath) Then
+      If clsXmlFile.SaveDocument(m_DataTable, clsSettings.XmlFilePath, m_DataPath) Then
         m_IsDirty = False
       Else
         IsError = True
@@ -172,7 +171,7 @@ Public Class MainWindow
       OFD.DefaultExt = "json"
       OFD.Filter = "Json files|*.json"
       OFD.FilterIndex = 0
-      OFD.InitialDirectory = m_Datapath
+      OFD.InitialDirectory = m_DataPath
       OFD.Title = "Load Configuration"
       If OFD.ShowDialog Then
         Dim json As String = File.ReadAllText(OFD.FileName)
@@ -191,22 +190,22 @@ Public Class MainWindow
 
   Private Sub mnuSaveConfig_Click(sender As Object, e As RoutedEventArgs) Handles mnuSaveConfig.Click
     Try
-      Dim OFD As New Microsoft.Win32.SaveFileDialog
-      OFD.CheckFileExists = False
-      OFD.DefaultExt = "json"
-      OFD.Filter = "Json files|*.json"
-      OFD.FilterIndex = 0
-      OFD.InitialDirectory = m_Datapath
-      OFD.Title = "Save Configuration"
+      Dim SFD As New Microsoft.Win32.SaveFileDialog
+      SFD.CheckFileExists = False
+      SFD.DefaultExt = "json"
+      SFD.Filter = "Json files|*.json"
+      SFD.FilterIndex = 0
+      SFD.InitialDirectory = m_DataPath
+      SFD.Title = "Save Configuration"
       ' Suggests the loaded file's name, except when it is the automatic LastUsedConfig.json.
       If m_LoadedFile <> m_DataFile Then
-        OFD.FileName = Path.GetFileName(m_LoadedFile)
+        SFD.FileName = Path.GetFileName(m_LoadedFile)
       End If
-      If OFD.ShowDialog Then
+      If SFD.ShowDialog Then
         Dim json As String = JsonConvert.SerializeObject(m_DataTable)
-        File.WriteAllText(OFD.FileName, json)
+        File.WriteAllText(SFD.FileName, json)
       End If
-      OFD = Nothing
+      SFD = Nothing
     Catch ex As Exception
       clsError.ShowError(ex)
     End Try
@@ -322,10 +321,10 @@ Public Class MainWindow
       If Directory.Exists(clsSettings.XmlFilePath) Then
         ' Configurations and LastUsedConfig.json live in a CommandOnEvent folder under the user's
         ' AppData.
-        m_Datapath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CommandOnEvent")
-        m_DataFile = Path.Combine(m_Datapath, "LastUsedConfig.json")
-        If Not Directory.Exists(m_Datapath) Then
-          Directory.CreateDirectory(m_Datapath)
+        m_DataPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "CommandOnEvent")
+        m_DataFile = Path.Combine(m_DataPath, "LastUsedConfig.json")
+        If Not Directory.Exists(m_DataPath) Then
+          Directory.CreateDirectory(m_DataPath)
         End If
         If File.Exists(m_DataFile) Then
           Dim json As String = File.ReadAllText(m_DataFile)
